@@ -673,7 +673,7 @@ Public Class FormStage
                     ' sound, and the form does not repaint meanwhile.
                     Threading.Thread.Sleep(800)
                     PicQuestionArea.SizeMode = PictureBoxSizeMode.Zoom
-                    PicQuestionArea.Image = Image.FromFile(Application.StartupPath & "\Parts\maru.jpg")
+                    PicQuestionArea.Image = Image.FromFile(Path.Combine(Application.StartupPath, "Parts", "maru.jpg"))
                     MaruSound.Play() : MaruSound.Dispose()
                 End If
 
