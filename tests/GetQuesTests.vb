@@ -1,0 +1,42 @@
+Public Class GetQuesTests
+
+    Private Function GCD(A As Integer, B As Integer) As Integer
+        Return If(B = 0, A, GCD(B, A Mod B))
+    End Function
+
+    ''' <summary>
+    ''' 3・4 段階：n は 2～9、a/b は既約の真分数で b は 2～9、積は整数にならない。
+    ''' 約分できる問題（n と b）とできない問題の両方がある。
+    ''' </summary>
+    <Theory>
+    <InlineData(3, "^(?<n>\d)×(?<a>\d)/(?<b>\d)$")>
+    <InlineData(4, "^(?<a>\d)/(?<b>\d)×(?<n>\d)$")>
+    Public Sub IntegerTimesFractionRules(Stage As Integer, Shape As String)
+        For Try1 As Integer = 1 To 20
+            Dim Q As List(Of String) = If(Stage = 3, New GetQues3().ResultQuestion(), New GetQues4().ResultQuestion())
+            Assert.Equal(5, Q.Distinct().Count())
+            Dim Cancels As New List(Of Boolean)
+            For Each S As String In Q
+                Dim M As Match = Regex.Match(S, Shape)
+                Assert.True(M.Success, S)
+                Dim N As Integer = M.Groups("n").Value, A As Integer = M.Groups("a").Value, B As Integer = M.Groups("b").Value
+                Assert.InRange(N, 2, 9) : Assert.InRange(B, 2, 9)
+                Assert.True(A >= 1 AndAlso A < B AndAlso GCD(A, B) = 1, S)
+                Assert.NotEqual(0, (N * A) Mod B)
+                Cancels.Add(GCD(N, B) <> 1)
+            Next
+            Assert.Contains(True, Cancels) : Assert.Contains(False, Cancels)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub OtherStagesGiveFiveQuestionsOfTheirShape()
+        For Each Entry In {(New GetQues1().ResultQuestion(), "^\d/\d×\d/\d$"),
+                           (New GetQues2().ResultQuestion(), "^\d+/\d+×\d+/\d+$"),
+                           (New GetQues5().ResultQuestion(), "^(\d&)?\d+/\d+×(\d&)?\d+/\d+$"),
+                           (New GetQues6().ResultQuestion(), "^((\d&)?\d+/\d+×){2}(\d&)?\d+/\d+$")}
+            Assert.Equal(5, Entry.Item1.Count)
+            Assert.All(Entry.Item1, Sub(q) Assert.Matches(Entry.Item2, q))
+        Next
+    End Sub
+End Class
