@@ -10,6 +10,7 @@ Public Class FractionOnlyBuildPaintData
     Private Const LFU As Single = 22        '行送り（FormStage の LFU と同じ）
     Private Const HintSpace As Single = 6   'ヒントとヒントの間
     Private Const BarChar As Char = "─"c
+    Private Const FracSpace As Single = 2   '分数の左右のすき間
 
     'a/b、[a×b]/[c×d] などの分数。帯分数 w&n/d は整数部分 w も含む。
     Private Shared ReadOnly FractionRegex As New Regex("(\d+&)?(\[[\d×]+\]|\d+)/(\[[\d×]+\]|\d+)")
@@ -82,12 +83,13 @@ Public Class FractionOnlyBuildPaintData
             Dim NumeW As Single = Measure(Line.Substring(Nume.Index, Nume.Length).Replace("[", "").Replace("]", ""))
             Dim DenoW As Single = Measure(Line.Substring(Deno.Index, Deno.Length).Replace("[", "").Replace("]", ""))
             '横線は分子・分母の広いほうの幅まで線の文字を並べる
+            X += FracSpace
             Dim Bar As New String(BarChar, Math.Max(1, CInt(Math.Ceiling(Math.Max(NumeW, DenoW) / Measure(BarChar)))))
             Dim BarW As Single = Measure(Bar)
             AddRuns(Top, "Nume", Line, Colors, Nume.Index, Nume.Index + Nume.Length, X + (BarW - NumeW) / 2, Y)
             Middle.Add(Item(Bar, "Line", Colors(Deno.Index - 1), X, MiddleY))
             AddRuns(Bottom, "Deno", Line, Colors, Deno.Index, Deno.Index + Deno.Length, X + (BarW - DenoW) / 2, Y + LFU)
-            X += BarW
+            X += BarW + FracSpace
             P = M.Index + M.Length
         Next
         AddRuns(Middle, "Text", Line, Colors, P, Line.Length, X, MiddleY)
