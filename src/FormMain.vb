@@ -1,5 +1,3 @@
-Imports System.IO
-
 ''' <summary>
 ''' メイン画面。６つのステージとそれぞれの挑戦回数を表示し、選んだステージの問題を作って
 ''' FormStage を開く。FormStage と HowToCalc はこのフォームの既定のインスタンスを参照する。

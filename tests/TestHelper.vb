@@ -1,6 +1,3 @@
-Imports System.IO
-Imports System.Reflection
-
 'フォームの既定のインスタンスを共有するので、テストは順番に実行する。
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -86,7 +83,7 @@ Public Class FormTestBase
 
     ''' <summary>コントロールをマウスでクリックしたときと同じ MouseClick イベントを起こす。</summary>
     Protected Sub MouseClick(Target As Control, Button As MouseButtons)
-        GetType(Control).GetMethod("OnMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic).
+        GetType(Control).GetMethod("OnMouseClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).
             Invoke(Target, {New MouseEventArgs(Button, 1, 1, 1, 0)})
     End Sub
 
