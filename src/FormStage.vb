@@ -79,7 +79,7 @@ Public Class FormStage
 
     'フォームサイズ等の設定
     Private Sub FormStage_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Reset()
+        ResetControls()
 
         Me.Text = FormMain.StageTitle(NowStage - 1)
         FormSet()

@@ -40,14 +40,15 @@ Public Class GetQues5
                         Dim FD As Integer = j * l \ GCD(i * k, j * l)
                         ' The first fraction is improper with a whole part under 10 and the second
                         ' is proper. Both are reduced, the denominators differ, and no cross pair
-                        ' shares a factor. The reduced denominator stays under 30.
-                        If i > j AndAlso i \ j < 10 AndAlso GCD(i, j) = 1 AndAlso k < l AndAlso GCD(k, l) = 1 AndAlso GCD(i, l) = 1 AndAlso GCD(j, k) = 1 AndAlso j <> l AndAlso FD < 30 Then
+                        ' shares a factor. The reduced numerator stays under 50 and the
+                        ' denominator under 30.
+                        If i > j AndAlso i \ j < 10 AndAlso GCD(i, j) = 1 AndAlso k < l AndAlso GCD(k, l) = 1 AndAlso GCD(i, l) = 1 AndAlso GCD(j, k) = 1 AndAlso j <> l AndAlso FB < 50 AndAlso FD < 30 Then
                             FirstTwo.Add(i & "/" & j & "×" & k & "/" & l)
                         End If
                         ' Same shapes as above, but at least one cross pair cancels. A reduced
                         ' denominator of 1 means a whole-number result, which goes to its own
                         ' list.
-                        If i > j AndAlso i \ j < 10 AndAlso GCD(i, j) = 1 AndAlso k < l AndAlso GCD(k, l) = 1 AndAlso (GCD(i, l) <> 1 OrElse GCD(j, k) <> 1) AndAlso j <> l AndAlso FD < 30 Then
+                        If i > j AndAlso i \ j < 10 AndAlso GCD(i, j) = 1 AndAlso k < l AndAlso GCD(k, l) = 1 AndAlso (GCD(i, l) <> 1 OrElse GCD(j, k) <> 1) AndAlso j <> l AndAlso FB < 50 AndAlso FD < 30 Then
                             If FD <> 1 Then
                                 FirstTwoNoP.Add(i & "/" & j & "×" & k & "/" & l)
                             Else
@@ -60,7 +61,7 @@ Public Class GetQues5
                         If i < j AndAlso GCD(i, j) = 1 AndAlso k > l AndAlso k \ l < 10 AndAlso GCD(k, l) = 1 AndAlso GCD(i, l) = 1 AndAlso GCD(j, k) = 1 AndAlso j <> l AndAlso FB < 50 AndAlso FD < 30 Then
                             LastTwo.Add(i & "/" & j & "×" & k & "/" & l)
                         End If
-                        If i < j AndAlso GCD(i, j) = 1 AndAlso k > l AndAlso k \ l < 10 AndAlso GCD(k, l) = 1 AndAlso (GCD(i, l) <> 1 OrElse GCD(j, k) <> 1) AndAlso j <> l AndAlso FD < 30 Then
+                        If i < j AndAlso GCD(i, j) = 1 AndAlso k > l AndAlso k \ l < 10 AndAlso GCD(k, l) = 1 AndAlso (GCD(i, l) <> 1 OrElse GCD(j, k) <> 1) AndAlso j <> l AndAlso FB < 50 AndAlso FD < 30 Then
                             If FD <> 1 Then
                                 LastTwoNoP.Add(i & "/" & j & "×" & k & "/" & l)
                             Else

@@ -2,6 +2,16 @@ Public Class FormStageTests
     Inherits FormTestBase
 
     <Fact>
+    Public Sub AFreshStageWaitsForTheQuestionButton()
+        Dim Fm As FormMain = My.Forms.FormMain
+        Fm.Show()
+        Fm.BtnStage1.PerformClick()
+        Dim Fs As FormStage = My.Forms.FormStage
+        Assert.True(Fs.BtnQuestion.Enabled)
+        Assert.False(Fs.BtnNext.Enabled) : Assert.False(Fs.BtnJudge.Enabled)
+    End Sub
+
+    <Fact>
     Public Sub Stage1ProblemIsPlayedStepByStep()
         Dim Fs As FormStage = StartStage(1, "2/3×5/7", "1/2×3/5")
         Fs.BtnNext.PerformClick()

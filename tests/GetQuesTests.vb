@@ -29,6 +29,35 @@ Public Class GetQuesTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' 5 段階：積を約分した分子は 50 未満で、どの手順の答えも 2 けたまでの数（SetFraction が並べられる形）。
+    ''' 乱数の種は時刻の文字列の最後の 2 けた（秒）なので、時刻の書式をその 2 けたにして 60 通りすべてを調べる。
+    ''' </summary>
+    <Fact>
+    Public Sub MixedNumberProductsKeepTwoDigitSteps()
+        Dim Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            My.Forms.FormMain.NowStage = 5
+            For Seed As Integer = 0 To 59
+                Dim Clock As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture.Clone()
+                Clock.DateTimeFormat.LongTimePattern = "'" & Seed.ToString("00") & "'"
+                Threading.Thread.CurrentThread.CurrentCulture = Clock
+                For Each Q As String In New GetQues5().ResultQuestion()
+                    Dim Nume As Integer = 1, Deno As Integer = 1
+                    For Each M As Match In Regex.Matches(Q, "((?<w>\d)&)?(?<n>\d+)/(?<d>\d+)")
+                        Dim D As Integer = M.Groups("d").Value
+                        Nume *= Val(M.Groups("w").Value) * D + M.Groups("n").Value : Deno *= D
+                    Next
+                    Assert.True(Nume \ GCD(Nume, Deno) < 50, Q)
+                    Assert.All(New HowToCalc(Q).ResultRightAnswer(), Sub(a) Assert.DoesNotMatch("\d{3}", a))
+                Next
+            Next
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Culture
+            My.Forms.FormMain.Dispose()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub OtherStagesGiveFiveQuestionsOfTheirShape()
         For Each Entry In {(New GetQues1().ResultQuestion(), "^\d/\d×\d/\d$"),
