@@ -108,7 +108,7 @@ Public Class FormStage
         ' The labels are collected first and removed afterwards, because removing controls while
         ' enumerating the same Controls collection changes it during the loop.
         For Each c As Control In PicQuestionArea.Controls
-            If TypeOf c Is Label AndAlso c.Name IsNot LblBlink Then Lbl.Add(c)
+            If TypeOf c Is Label AndAlso c IsNot LblBlink Then Lbl.Add(c)
         Next
         For Each l As Label In Lbl
             PicQuestionArea.Controls.Remove(l)
@@ -804,6 +804,7 @@ Public Class FormStage
                 e.Graphics.DrawString(Str, FF, Fr, px, py)
             Next
         Next
+        Fnt.Dispose()
     End Sub
 
     '履歴の１ページの縦幅を戻す

@@ -87,9 +87,9 @@ Public Class GetQues5
             Next
         Next
 
-        Dim s As String = DateTime.Now.ToLongTimeString()
-        ' Only the last two characters of the time string feed the seed, so instances built within
-        ' the same second draw the same set.
+        Dim s As String = Regex.Replace(DateTime.Now.ToLongTimeString(), "\D", "")
+        ' Only the last two digits of the time string (the seconds, also where the format ends
+        ' with AM or PM) feed the seed, so instances built within the same second draw the same set.
         r = New Random(CInt(s.Substring(s.Length - 2, 2)))
         ' Chooses which pair of lists supplies questions 4 and 5. Each case takes one cancelling
         ' question with a fractional result and one with a whole-number result.

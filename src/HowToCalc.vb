@@ -450,14 +450,9 @@ Public Class HowToCalc
                             Advice.Add("帯分数を仮分数に直します。" & vbCr &
                                        "2/3×1/2×" & Red & "1&3/4" & Blk & "=" &
                                        "2/3×1/2×" & Red & "7/4")
-                            Select Case True
-                                Case SA.Contains("&") = True
-                                    SA = ConvertToImproperFraction(SA)
-                                Case SB.Contains("&") = True
-                                    SB = ConvertToImproperFraction(SB)
-                                Case SC.Contains("&") = True
-                                    SC = ConvertToImproperFraction(SC)
-                            End Select
+                            If SA.Contains("&") = True Then SA = ConvertToImproperFraction(SA)
+                            If SB.Contains("&") = True Then SB = ConvertToImproperFraction(SB)
+                            If SC.Contains("&") = True Then SC = ConvertToImproperFraction(SC)
                             Formula = SA & "×" & SB & "×" & SC
                             RightAnswer.Add(Formula)
                         End If

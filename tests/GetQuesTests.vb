@@ -31,7 +31,7 @@ Public Class GetQuesTests
 
     ''' <summary>
     ''' 5 段階：積を約分した分子は 50 未満で、どの手順の答えも 2 けたまでの数（SetFraction が並べられる形）。
-    ''' 乱数の種は時刻の文字列の最後の 2 けた（秒）なので、時刻の書式をその 2 けたにして 60 通りすべてを調べる。
+    ''' 乱数の種は時刻の文字列の最後の 2 けた（秒）なので、時刻の書式をその 2 けたと午前・午後の記号にして 60 通りすべてを調べる。
     ''' </summary>
     <Fact>
     Public Sub MixedNumberProductsKeepTwoDigitSteps()
@@ -40,7 +40,7 @@ Public Class GetQuesTests
             My.Forms.FormMain.NowStage = 5
             For Seed As Integer = 0 To 59
                 Dim Clock As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture.Clone()
-                Clock.DateTimeFormat.LongTimePattern = "'" & Seed.ToString("00") & "'"
+                Clock.DateTimeFormat.LongTimePattern = "'" & Seed.ToString("00") & "' tt"
                 Threading.Thread.CurrentThread.CurrentCulture = Clock
                 For Each Q As String In New GetQues5().ResultQuestion()
                     Dim Nume As Integer = 1, Deno As Integer = 1

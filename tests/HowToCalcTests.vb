@@ -9,6 +9,7 @@ Public Class HowToCalcTests
     <InlineData(4, "5/6×2", "[5×2]/[6]|[5×1]/[3]|5/3")>
     <InlineData(5, "1&1/2×2/3", "3/2×2/3|[3×2]/[2×3]|[1×1]/[1×1]|1/1|1")>
     <InlineData(6, "2/3×1/4×1/2", "[2×1×1]/[3×4×2]|[1×1×1]/[3×2×2]Or[1×1×1]/[3×4×1]|1/12")>
+    <InlineData(6, "1&2/3×1&1/4×1/7", "5/3×5/4×1/7|[5×5×1]/[3×4×7]|25/84")>
     Public Sub StepsOfOneProblemPerStage(Stage As Integer, Question As String, Steps As String)
         Try
             My.Forms.FormMain.NowStage = Stage
