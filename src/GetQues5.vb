@@ -88,9 +88,9 @@ Public Class GetQues5
         Next
 
         Dim s As String = Regex.Replace(DateTime.Now.ToLongTimeString(), "\D", "")
-        ' Only the last two digits of the time string (the seconds, also where the format ends
+        ' All digits of the time string (hours, minutes and seconds, also where the format ends
         ' with AM or PM) feed the seed, so instances built within the same second draw the same set.
-        r = New Random(CInt(s.Substring(s.Length - 2, 2)))
+        r = New Random(CInt(s))
         ' Chooses which pair of lists supplies questions 4 and 5. Each case takes one cancelling
         ' question with a fractional result and one with a whole-number result.
         Dim a As Integer = r.Next(0, 3)

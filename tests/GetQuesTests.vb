@@ -31,18 +31,21 @@ Public Class GetQuesTests
 
     ''' <summary>
     ''' 5 段階：積を約分した分子は 50 未満で、どの手順の答えも 2 けたまでの数（SetFraction が並べられる形）。
-    ''' 乱数の種は時刻の文字列の最後の 2 けた（秒）なので、時刻の書式をその 2 けたと午前・午後の記号にして 60 通りすべてを調べる。
+    ''' 乱数の種は時刻の文字列の数字すべてなので、秒だけが同じ 60 の時刻（分と午前・午後の記号つき）を調べ、問題の組が時刻で変わることも確かめる。
     ''' </summary>
     <Fact>
     Public Sub MixedNumberProductsKeepTwoDigitSteps()
         Dim Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         Try
             My.Forms.FormMain.NowStage = 5
+            Dim Sets As New HashSet(Of String)
             For Seed As Integer = 0 To 59
                 Dim Clock As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture.Clone()
-                Clock.DateTimeFormat.LongTimePattern = "'" & Seed.ToString("00") & "' tt"
+                Clock.DateTimeFormat.LongTimePattern = "'" & Seed.ToString("00") & ":00' tt"
                 Threading.Thread.CurrentThread.CurrentCulture = Clock
-                For Each Q As String In New GetQues5().ResultQuestion()
+                Dim Qs As List(Of String) = New GetQues5().ResultQuestion()
+                Sets.Add(String.Join(",", Qs))
+                For Each Q As String In Qs
                     Dim Nume As Integer = 1, Deno As Integer = 1
                     For Each M As Match In Regex.Matches(Q, "((?<w>\d)&)?(?<n>\d+)/(?<d>\d+)")
                         Dim D As Integer = M.Groups("d").Value
@@ -52,6 +55,7 @@ Public Class GetQuesTests
                     Assert.All(New HowToCalc(Q).ResultRightAnswer(), Sub(a) Assert.DoesNotMatch("\d{3}", a))
                 Next
             Next
+            Assert.True(Sets.Count > 1)
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = Culture
             My.Forms.FormMain.Dispose()
