@@ -14,7 +14,7 @@ Public Class GetQues1
 
         Dim r As Random = New Random
 
-        Dim MFIRC As List(Of String) = New List(Of String)
+        Dim NoReduce As List(Of String) = New List(Of String)
 
         For i As Integer = 1 To 9
             For j As Integer = 2 To 9
@@ -23,7 +23,7 @@ Public Class GetQues1
                         ' Both fractions are proper and reduced, the denominators differ, and no
                         ' cross pair shares a factor, e.g. 2/3 × 5/7 = 10/21.
                         If i < j AndAlso GCD(i, j) = 1 AndAlso k < l AndAlso GCD(k, l) = 1 AndAlso GCD(i, l) = 1 AndAlso GCD(j, k) = 1 AndAlso j <> l Then
-                            MFIRC.Add(i & "/" & j & "×" & k & "/" & l)
+                            NoReduce.Add(i & "/" & j & "×" & k & "/" & l)
                         End If
                     Next
                 Next
@@ -34,9 +34,9 @@ Public Class GetQues1
         ' Removing each pick keeps the five entries distinct, though a pair and its reverse order
         ' can both appear.
         For a As Integer = 1 To 5
-            b = r.Next(0, MFIRC.Count)
-            Question.Add(MFIRC(b))
-            MFIRC.RemoveAt(b)
+            b = r.Next(0, NoReduce.Count)
+            Question.Add(NoReduce(b))
+            NoReduce.RemoveAt(b)
         Next
 
     End Sub

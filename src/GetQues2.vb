@@ -14,11 +14,11 @@ Public Class GetQues2
 
         Dim r As Random = New Random
 
-        Dim MFMF As List(Of String) = New List(Of String)
-        Dim MFWF As List(Of String) = New List(Of String)
-        Dim MFMK As List(Of String) = New List(Of String)
-        Dim FMMK As List(Of String) = New List(Of String)
-        Dim MFPK As List(Of String) = New List(Of String)
+        Dim ReduceDenoANumeB As List(Of String) = New List(Of String)
+        Dim ReduceNumeADenoB As List(Of String) = New List(Of String)
+        Dim ReduceHundredths As List(Of String) = New List(Of String)
+        Dim ReduceBoth As List(Of String) = New List(Of String)
+        Dim WholeProduct As List(Of String) = New List(Of String)
 
         For i As Integer = 1 To 9
             For j As Integer = 2 To 18
@@ -29,36 +29,36 @@ Public Class GetQues2
                         ' Both fractions are proper and reduced. Only the second numerator and the
                         ' first denominator cancel.
                         If i < j AndAlso GCD(i, j) = 1 AndAlso k < l AndAlso GCD(k, l) = 1 AndAlso GCD(i, l) = 1 AndAlso GCD(j, k) <> 1 AndAlso j <> l AndAlso j < 10 AndAlso k < 10 AndAlso FD < 30 Then
-                            MFMF.Add(i & "/" & j & "×" & k & "/" & l)
+                            ReduceDenoANumeB.Add(i & "/" & j & "×" & k & "/" & l)
                         End If
                         ' Only the first numerator and the second denominator cancel.
                         If i < j AndAlso GCD(i, j) = 1 AndAlso k < l AndAlso GCD(k, l) = 1 AndAlso GCD(i, l) <> 1 AndAlso GCD(j, k) = 1 AndAlso j <> l AndAlso i < 10 AndAlso l < 10 AndAlso FD < 30 Then
-                            MFWF.Add(i & "/" & j & "×" & k & "/" & l)
+                            ReduceNumeADenoB.Add(i & "/" & j & "×" & k & "/" & l)
                         End If
                         ' Both cross pairs cancel. Denominators may go up to 18 here.
                         If i < j AndAlso GCD(i, j) = 1 AndAlso k < l AndAlso GCD(k, l) = 1 AndAlso GCD(i, l) <> 1 AndAlso GCD(j, k) <> 1 AndAlso j <> l Then
-                            FMMK.Add(i & "/" & j & "×" & k & "/" & l)
+                            ReduceBoth.Add(i & "/" & j & "×" & k & "/" & l)
                         End If
                         ' i/100 and 25/l each stay reduced and both cross pairs cancel, e.g. 3/100
                         ' × 25/6 = 75/600 = 1/8. These tests ignore j and k, so every entry
                         ' repeats equally and the draw stays even. Both orders are added.
                         If i < l AndAlso i < 10 AndAlso l < 15 AndAlso GCD(i, l) <> 1 AndAlso GCD(i, 100) = 1 AndAlso GCD(25, l) = 1 Then
-                            MFMK.Add(i & "/100" & "×25/" & l)
-                            MFMK.Add("25/" & l & "×" & i & "/100")
+                            ReduceHundredths.Add(i & "/100" & "×25/" & l)
+                            ReduceHundredths.Add("25/" & l & "×" & i & "/100")
                         End If
                         If i < l AndAlso i < 10 AndAlso l < 19 AndAlso GCD(i, l) <> 1 AndAlso GCD(i, 100) = 1 AndAlso GCD(50, l) = 1 Then
-                            MFMK.Add(i & "/100" & "×50/" & l)
-                            MFMK.Add("50/" & l & "×" & i & "/100")
+                            ReduceHundredths.Add(i & "/100" & "×50/" & l)
+                            ReduceHundredths.Add("50/" & l & "×" & i & "/100")
                         End If
                         ' Within the loop ranges, only 7/100 × 75/14 and its reverse pass.
                         If i < l AndAlso i < 10 AndAlso l < 15 AndAlso GCD(i, l) <> 1 AndAlso GCD(i, 100) = 1 AndAlso GCD(75, l) = 1 Then
-                            MFMK.Add(i & "/100" & "×75/" & l)
-                            MFMK.Add("75/" & l & "×" & i & "/100")
+                            ReduceHundredths.Add(i & "/100" & "×75/" & l)
+                            ReduceHundredths.Add("75/" & l & "×" & i & "/100")
                         End If
                         ' The first fraction may be improper. Both cross pairs cancel, and the
                         ' product is a whole number other than 1, e.g. 8/3 × 3/4 = 2.
                         If GCD(i, j) = 1 AndAlso k < l AndAlso GCD(k, l) = 1 AndAlso GCD(i, l) <> 1 AndAlso GCD(j, k) <> 1 AndAlso FD = 1 AndAlso FB <> 1 Then
-                            MFPK.Add(i & "/" & j & "×" & k & "/" & l)
+                            WholeProduct.Add(i & "/" & j & "×" & k & "/" & l)
                         End If
                     Next
                 Next
@@ -66,21 +66,21 @@ Public Class GetQues2
         Next
 
         ' One question from each list, in this fixed order.
-        Dim Q1 As Integer = r.Next(0, MFMF.Count)
-        Question.Add(MFMF(Q1))
-        MFMF.RemoveAt(Q1)
-        Dim Q2 As Integer = r.Next(0, MFWF.Count)
-        Question.Add(MFWF(Q2))
-        MFWF.RemoveAt(Q2)
-        Dim Q3 As Integer = r.Next(0, FMMK.Count)
-        Question.Add(FMMK(Q3))
-        FMMK.RemoveAt(Q3)
-        Dim Q4 As Integer = r.Next(0, MFMK.Count)
-        Question.Add(MFMK(Q4))
-        MFMK.RemoveAt(Q4)
-        Dim Q5 As Integer = r.Next(0, MFPK.Count)
-        Question.Add(MFPK(Q5))
-        MFPK.RemoveAt(Q5)
+        Dim Q1 As Integer = r.Next(0, ReduceDenoANumeB.Count)
+        Question.Add(ReduceDenoANumeB(Q1))
+        ReduceDenoANumeB.RemoveAt(Q1)
+        Dim Q2 As Integer = r.Next(0, ReduceNumeADenoB.Count)
+        Question.Add(ReduceNumeADenoB(Q2))
+        ReduceNumeADenoB.RemoveAt(Q2)
+        Dim Q3 As Integer = r.Next(0, ReduceBoth.Count)
+        Question.Add(ReduceBoth(Q3))
+        ReduceBoth.RemoveAt(Q3)
+        Dim Q4 As Integer = r.Next(0, ReduceHundredths.Count)
+        Question.Add(ReduceHundredths(Q4))
+        ReduceHundredths.RemoveAt(Q4)
+        Dim Q5 As Integer = r.Next(0, WholeProduct.Count)
+        Question.Add(WholeProduct(Q5))
+        WholeProduct.RemoveAt(Q5)
 
     End Sub
 
