@@ -7,8 +7,8 @@ Public Class GetQues5
     End Sub
 
     ''' <summary>
-    ''' Returns the stored list itself, not a copy. Questions 1 to 3 come from FirstTwo, LastTwo and
-    ''' LastTwoBW in that order.
+    ''' Returns the stored list itself, not a copy. Questions 1 to 3 come from FirstMixed, LastMixed
+    ''' and BothMixed in that order.
     ''' </summary>
     Public Function ResultQuestion() As List(Of String)
         Return Me.Question
@@ -18,17 +18,17 @@ Public Class GetQues5
 
         Dim r As Random = New Random
 
-        Dim FirstTwo As List(Of String) = New List(Of String)
-        Dim FirstTwoNoP As List(Of String) = New List(Of String)
-        Dim FirstTwoNoPBW As List(Of String) = New List(Of String)
+        Dim FirstMixed As List(Of String) = New List(Of String)
+        Dim FirstMixedReduce As List(Of String) = New List(Of String)
+        Dim FirstMixedWhole As List(Of String) = New List(Of String)
 
-        Dim LastTwo As List(Of String) = New List(Of String)
-        Dim LastTwoNoP As List(Of String) = New List(Of String)
-        Dim LastTwoNoPBW As List(Of String) = New List(Of String)
+        Dim LastMixed As List(Of String) = New List(Of String)
+        Dim LastMixedReduce As List(Of String) = New List(Of String)
+        Dim LastMixedWhole As List(Of String) = New List(Of String)
 
-        Dim LastTwoBW As List(Of String) = New List(Of String)
-        Dim LastTwoBWNoP As List(Of String) = New List(Of String)
-        Dim LastTwoBWNoPBW As List(Of String) = New List(Of String)
+        Dim BothMixed As List(Of String) = New List(Of String)
+        Dim BothMixedReduce As List(Of String) = New List(Of String)
+        Dim BothMixedWhole As List(Of String) = New List(Of String)
 
         For i As Integer = 1 To 29
             For j As Integer = 2 To 10
@@ -43,42 +43,42 @@ Public Class GetQues5
                         ' shares a factor. The reduced numerator stays under 50 and the
                         ' denominator under 30.
                         If i > j AndAlso i \ j < 10 AndAlso GCD(i, j) = 1 AndAlso k < l AndAlso GCD(k, l) = 1 AndAlso GCD(i, l) = 1 AndAlso GCD(j, k) = 1 AndAlso j <> l AndAlso FB < 50 AndAlso FD < 30 Then
-                            FirstTwo.Add(i & "/" & j & "×" & k & "/" & l)
+                            FirstMixed.Add(i & "/" & j & "×" & k & "/" & l)
                         End If
                         ' Same shapes as above, but at least one cross pair cancels. A reduced
                         ' denominator of 1 means a whole-number result, which goes to its own
                         ' list.
                         If i > j AndAlso i \ j < 10 AndAlso GCD(i, j) = 1 AndAlso k < l AndAlso GCD(k, l) = 1 AndAlso (GCD(i, l) <> 1 OrElse GCD(j, k) <> 1) AndAlso j <> l AndAlso FB < 50 AndAlso FD < 30 Then
                             If FD <> 1 Then
-                                FirstTwoNoP.Add(i & "/" & j & "×" & k & "/" & l)
+                                FirstMixedReduce.Add(i & "/" & j & "×" & k & "/" & l)
                             Else
-                                FirstTwoNoPBW.Add(i & "/" & j & "×" & k & "/" & l)
+                                FirstMixedWhole.Add(i & "/" & j & "×" & k & "/" & l)
                             End If
                         End If
 
                         ' The first fraction is proper, the second improper, and nothing cancels.
                         ' The reduced numerator must stay under 50.
                         If i < j AndAlso GCD(i, j) = 1 AndAlso k > l AndAlso k \ l < 10 AndAlso GCD(k, l) = 1 AndAlso GCD(i, l) = 1 AndAlso GCD(j, k) = 1 AndAlso j <> l AndAlso FB < 50 AndAlso FD < 30 Then
-                            LastTwo.Add(i & "/" & j & "×" & k & "/" & l)
+                            LastMixed.Add(i & "/" & j & "×" & k & "/" & l)
                         End If
                         If i < j AndAlso GCD(i, j) = 1 AndAlso k > l AndAlso k \ l < 10 AndAlso GCD(k, l) = 1 AndAlso (GCD(i, l) <> 1 OrElse GCD(j, k) <> 1) AndAlso j <> l AndAlso FB < 50 AndAlso FD < 30 Then
                             If FD <> 1 Then
-                                LastTwoNoP.Add(i & "/" & j & "×" & k & "/" & l)
+                                LastMixedReduce.Add(i & "/" & j & "×" & k & "/" & l)
                             Else
-                                LastTwoNoPBW.Add(i & "/" & j & "×" & k & "/" & l)
+                                LastMixedWhole.Add(i & "/" & j & "×" & k & "/" & l)
                             End If
                         End If
 
                         ' Both fractions are improper and nothing cancels.
                         If i > j AndAlso i \ j < 10 AndAlso GCD(i, j) = 1 AndAlso k > l AndAlso k \ l < 10 AndAlso GCD(k, l) = 1 AndAlso GCD(i, l) = 1 AndAlso GCD(j, k) = 1 AndAlso j <> l AndAlso FB < 50 AndAlso FD < 30 Then
-                            LastTwoBW.Add(i & "/" & j & "×" & k & "/" & l)
+                            BothMixed.Add(i & "/" & j & "×" & k & "/" & l)
                         End If
                         ' Both fractions are improper with at least one cancelling pair.
                         If i > j AndAlso i \ j < 10 AndAlso GCD(i, j) = 1 AndAlso k > l AndAlso k \ l < 10 AndAlso GCD(k, l) = 1 AndAlso (GCD(i, l) <> 1 OrElse GCD(j, k) <> 1) AndAlso j <> l AndAlso FB < 50 AndAlso FD < 30 Then
                             If FD <> 1 Then
-                                LastTwoBWNoP.Add(i & "/" & j & "×" & k & "/" & l)
+                                BothMixedReduce.Add(i & "/" & j & "×" & k & "/" & l)
                             Else
-                                LastTwoBWNoPBW.Add(i & "/" & j & "×" & k & "/" & l)
+                                BothMixedWhole.Add(i & "/" & j & "×" & k & "/" & l)
                             End If
                         End If
 
@@ -95,72 +95,63 @@ Public Class GetQues5
         ' question with a fractional result and one with a whole-number result.
         Dim a As Integer = r.Next(0, 3)
 
-        Dim b As Integer = r.Next(0, FirstTwo.Count)
+        Dim b As Integer = r.Next(0, FirstMixed.Count)
         ' Each entry holds exactly one multiplication sign, giving two operands. Improper operands
         ' are shown as mixed numbers.
-        Dim Q1 As String() = FirstTwo(b).Split("×")
+        Dim Q1 As String() = FirstMixed(b).Split("×")
         Q1(0) = ConvertToMixedFraction(Q1(0))
         Q1(1) = ConvertToMixedFraction(Q1(1))
-        Dim s1 As String = Q1(0) + "×" + Q1(1)
-        Me.Question.Add(s1)
+        Me.Question.Add(Q1(0) + "×" + Q1(1))
 
-        b = r.Next(0, LastTwo.Count)
-        Dim Q2 As String() = LastTwo(b).Split("×")
+        b = r.Next(0, LastMixed.Count)
+        Dim Q2 As String() = LastMixed(b).Split("×")
         Q2(0) = ConvertToMixedFraction(Q2(0))
         Q2(1) = ConvertToMixedFraction(Q2(1))
-        Dim s2 As String = Q2(0) + "×" + Q2(1)
-        Me.Question.Add(s2)
+        Me.Question.Add(Q2(0) + "×" + Q2(1))
 
-        b = r.Next(0, LastTwoBW.Count)
-        Dim Q3 As String() = LastTwoBW(b).Split("×")
+        b = r.Next(0, BothMixed.Count)
+        Dim Q3 As String() = BothMixed(b).Split("×")
         Q3(0) = ConvertToMixedFraction(Q3(0))
         Q3(1) = ConvertToMixedFraction(Q3(1))
-        Dim s3 As String = Q3(0) + "×" + Q3(1)
-        Me.Question.Add(s3)
+        Me.Question.Add(Q3(0) + "×" + Q3(1))
 
         Select Case a
             Case 0
-                b = r.Next(0, FirstTwoNoP.Count)
-                Dim Q4 As String() = FirstTwoNoP(b).Split("×")
+                b = r.Next(0, FirstMixedReduce.Count)
+                Dim Q4 As String() = FirstMixedReduce(b).Split("×")
                 Q4(0) = ConvertToMixedFraction(Q4(0))
                 Q4(1) = ConvertToMixedFraction(Q4(1))
-                Dim s4 As String = Q4(0) + "×" + Q4(1)
-                Me.Question.Add(s4)
+                Me.Question.Add(Q4(0) + "×" + Q4(1))
 
-                b = r.Next(0, LastTwoBWNoPBW.Count)
-                Dim Q5 As String() = LastTwoBWNoPBW(b).Split("×")
+                b = r.Next(0, BothMixedWhole.Count)
+                Dim Q5 As String() = BothMixedWhole(b).Split("×")
                 Q5(0) = ConvertToMixedFraction(Q5(0))
                 Q5(1) = ConvertToMixedFraction(Q5(1))
-                Dim s5 As String = Q5(0) + "×" + Q5(1)
-                Me.Question.Add(s5)
+                Me.Question.Add(Q5(0) + "×" + Q5(1))
             Case 1
-                b = r.Next(0, LastTwoNoP.Count)
-                Dim Q4 As String() = LastTwoNoP(b).Split("×")
+                b = r.Next(0, LastMixedReduce.Count)
+                Dim Q4 As String() = LastMixedReduce(b).Split("×")
                 Q4(0) = ConvertToMixedFraction(Q4(0))
                 Q4(1) = ConvertToMixedFraction(Q4(1))
-                Dim s4 As String = Q4(0) + "×" + Q4(1)
-                Me.Question.Add(s4)
+                Me.Question.Add(Q4(0) + "×" + Q4(1))
 
-                b = r.Next(0, FirstTwoNoPBW.Count)
-                Dim Q5 As String() = FirstTwoNoPBW(b).Split("×")
+                b = r.Next(0, FirstMixedWhole.Count)
+                Dim Q5 As String() = FirstMixedWhole(b).Split("×")
                 Q5(0) = ConvertToMixedFraction(Q5(0))
                 Q5(1) = ConvertToMixedFraction(Q5(1))
-                Dim s5 As String = Q5(0) + "×" + Q5(1)
-                Me.Question.Add(s5)
+                Me.Question.Add(Q5(0) + "×" + Q5(1))
             Case 2
-                b = r.Next(0, LastTwoBWNoP.Count)
-                Dim Q4 As String() = LastTwoBWNoP(b).Split("×")
+                b = r.Next(0, BothMixedReduce.Count)
+                Dim Q4 As String() = BothMixedReduce(b).Split("×")
                 Q4(0) = ConvertToMixedFraction(Q4(0))
                 Q4(1) = ConvertToMixedFraction(Q4(1))
-                Dim s4 As String = Q4(0) + "×" + Q4(1)
-                Me.Question.Add(s4)
+                Me.Question.Add(Q4(0) + "×" + Q4(1))
 
-                b = r.Next(0, LastTwoNoPBW.Count)
-                Dim Q5 As String() = LastTwoNoPBW(b).Split("×")
+                b = r.Next(0, LastMixedWhole.Count)
+                Dim Q5 As String() = LastMixedWhole(b).Split("×")
                 Q5(0) = ConvertToMixedFraction(Q5(0))
                 Q5(1) = ConvertToMixedFraction(Q5(1))
-                Dim s5 As String = Q5(0) + "×" + Q5(1)
-                Me.Question.Add(s5)
+                Me.Question.Add(Q5(0) + "×" + Q5(1))
         End Select
 
     End Sub
@@ -172,8 +163,8 @@ Public Class GetQues5
     ''' </summary>
     Private Function ConvertToMixedFraction(ByVal Fraction As String) As String
         Dim Parts As String() = Fraction.Split("/")
-        Dim p As Integer = CType(Parts(0), Integer)
-        Dim q As Integer = CType(Parts(1), Integer)
+        Dim p As Integer = Parts(0)
+        Dim q As Integer = Parts(1)
 
         If p < q Then
             Return Fraction

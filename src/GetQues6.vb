@@ -19,9 +19,9 @@ Public Class GetQues6
     ''' </summary>
     Private Sub GetQues()
 
-        Dim FSLTZ As List(Of String) = New List(Of String) '3つの真分数のかけ算のリスト
-        Dim FSLTZ_MFFC As List(Of String) = New List(Of String) '2つの真分数と最後の仮分数のかけ算のリスト
-        Dim FSLTZ_WFFC As List(Of String) = New List(Of String) '2つの真分数と最後の帯分数のかけ算のリスト
+        Dim ThreeProper As List(Of String) = New List(Of String) '3つの真分数のかけ算のリスト
+        Dim LastImproper As List(Of String) = New List(Of String) '2つの真分数と最後の仮分数のかけ算のリスト
+        Dim LastMixed As List(Of String) = New List(Of String) '2つの真分数と最後の帯分数のかけ算のリスト
 
         ' Caps the first numerator plus the last denominator at 12 in the first list, and the
         ' first numerator plus the second denominator in the other two lists. When i is 11 or
@@ -47,13 +47,7 @@ Public Class GetQues6
                                 Dim RESULT_DENO As Boolean = j * l * n \ GCD(i * k * m, j * l * n) < 10
 
                                 If FL AndAlso FC1 AndAlso FC2 AndAlso FC3 AndAlso RESULT_NUME AndAlso RESULT_DENO Then
-                                    Dim S1 As String = CStr(i)
-                                    Dim S2 As String = CStr(j)
-                                    Dim S3 As String = CStr(k)
-                                    Dim S4 As String = CStr(l)
-                                    Dim S5 As String = CStr(m)
-                                    Dim S6 As String = CStr(n)
-                                    FSLTZ.Add(S1 + "/" + S2 + "×" + S3 + "/" + S4 + "×" + S5 + "/" + S6)
+                                    ThreeProper.Add(i & "/" & j & "×" & k & "/" & l & "×" & m & "/" & n)
                                 End If
                             Next
                         Next
@@ -80,13 +74,7 @@ Public Class GetQues6
                                 Dim RESULT_DENO As Boolean = j * l * n \ GCD(i * k * m, j * l * n) < 10
 
                                 If FL AndAlso FC1 AndAlso FC2 AndAlso FC3 AndAlso RESULT_NUME AndAlso RESULT_DENO Then
-                                    Dim S1 As String = CStr(i)
-                                    Dim S2 As String = CStr(j)
-                                    Dim S3 As String = CStr(k)
-                                    Dim S4 As String = CStr(l)
-                                    Dim S5 As String = CStr(m)
-                                    Dim S6 As String = CStr(n)
-                                    FSLTZ_MFFC.Add(S1 + "/" + S2 + "×" + S3 + "/" + S4 + "×" + S5 + "/" + S6)
+                                    LastImproper.Add(i & "/" & j & "×" & k & "/" & l & "×" & m & "/" & n)
                                 End If
                             Next
                         Next
@@ -112,17 +100,10 @@ Public Class GetQues6
                                 Dim RESULT_DENO As Boolean = j * l * n \ GCD(i * k * m, j * l * n) < 10
 
                                 If FL AndAlso FC1 AndAlso FC2 AndAlso FC3 AndAlso RESULT_NUME AndAlso RESULT_DENO Then
-                                    Dim S1 As String = CStr(i)
-                                    Dim S2 As String = CStr(j)
-                                    Dim S3 As String = CStr(k)
-                                    Dim S4 As String = CStr(l)
-                                    Dim S5 As String = CStr(m)
-                                    Dim S6 As String = CStr(n)
                                     ' m > n, gcd 1 and n ≥ 2 mean the remainder is never 0, e.g.
                                     ' 7/3 becomes "2&1/3". The "&" keeps the later split at "×" to
                                     ' three parts.
-                                    Dim S7 As String = ConvertToMixedFraction(S5 + "/" + S6)
-                                    FSLTZ_WFFC.Add(S1 + "/" + S2 + "×" + S3 + "/" + S4 + "×" + S7)
+                                    LastMixed.Add(i & "/" & j & "×" & k & "/" & l & "×" & ConvertToMixedFraction(m & "/" & n))
                                 End If
                             Next
                         Next
@@ -134,11 +115,11 @@ Public Class GetQues6
         Dim r As Random = New Random
 
         For i As Integer = 0 To 1
-            Dim k As Integer = r.Next(0, FSLTZ.Count)
-            Dim s As String = FSLTZ(k)
+            Dim k As Integer = r.Next(0, ThreeProper.Count)
+            Dim s As String = ThreeProper(k)
             ' Removing the drawn entry stops the same product from being picked twice within the
             ' set.
-            FSLTZ.RemoveAt(k)
+            ThreeProper.RemoveAt(k)
 
             Dim strary() As String = s.Split("×")
             Dim s1 As String = strary(0)
@@ -167,9 +148,9 @@ Public Class GetQues6
         Next
 
         For i As Integer = 0 To 1
-            Dim k As Integer = r.Next(0, FSLTZ_MFFC.Count)
-            Dim s As String = FSLTZ_MFFC(k)
-            FSLTZ_MFFC.RemoveAt(k)
+            Dim k As Integer = r.Next(0, LastImproper.Count)
+            Dim s As String = LastImproper(k)
+            LastImproper.RemoveAt(k)
 
             Dim strary() As String = s.Split("×")
             Dim s1 As String = strary(0)
@@ -196,9 +177,9 @@ Public Class GetQues6
         Next
 
         For i As Integer = 0 To 0
-            Dim k As Integer = r.Next(0, FSLTZ_WFFC.Count)
-            Dim s As String = FSLTZ_WFFC(k)
-            FSLTZ_WFFC.RemoveAt(k)
+            Dim k As Integer = r.Next(0, LastMixed.Count)
+            Dim s As String = LastMixed(k)
+            LastMixed.RemoveAt(k)
 
             Dim strary() As String = s.Split("×")
             Dim s1 As String = strary(0)
@@ -232,8 +213,8 @@ Public Class GetQues6
     ''' </summary>
     Private Function ConvertToMixedFraction(ByVal Fraction As String) As String
         Dim Parts As String() = Fraction.Split("/")
-        Dim p As Integer = CType(Parts(0), Integer)
-        Dim q As Integer = CType(Parts(1), Integer)
+        Dim p As Integer = Parts(0)
+        Dim q As Integer = Parts(1)
 
         If p < q Then
             Return Fraction
