@@ -139,7 +139,6 @@ Public Class HowToCalc
                             Advice.Add("分子が分母の倍数になっているので、整数に" & vbCr &
                                        "なります。" & vbCr &
                                        "8/2=4")
-                            Dim CD As Integer = GCD(Numerator, Denominator)
                             ' The integer division result is stored into the String Formula
                             ' through implicit conversion.
                             Formula = (Numerator \ Denominator)
@@ -488,31 +487,31 @@ Public Class HowToCalc
                            GCD(NumeC, DenoB) <> 1 Then
                             Advice.Add("分子、分母を約分します。" & vbCr &
                            "[" & Red & "2" & Blk & "×1×" & Blu & "3" & Blk & "]/[" & Blu & "3" & Blk & "×5×" & Red & "4" & Blk & "]=[1×1×1]/[1×5×2]")
-                            Dim K As List(Of String)
+                            Dim Reductions As List(Of String)
                             ' When several cross pairs share factors, the result depends on the
-                            ' order in which the cancellations are applied, so K holds every
-                            ' distinct outcome. Example: 2/3×1/4×1/2 gives [1×1×1]/[3×2×2] when 2
-                            ' is cancelled with 4 first, or [1×1×1]/[3×4×1] when 2 is cancelled
-                            ' with 2 first; both equal 1/12.
-                            K = GetReductionResultPattern(NumeA, NumeB, NumeC, DenoA, DenoB, DenoC)
+                            ' order in which the cancellations are applied, so Reductions holds
+                            ' every distinct outcome. Example: 2/3×1/4×1/2 gives [1×1×1]/[3×2×2]
+                            ' when 2 is cancelled with 4 first, or [1×1×1]/[3×4×1] when 2 is
+                            ' cancelled with 2 first; both equal 1/12.
+                            Reductions = GetReductionResultPattern(NumeA, NumeB, NumeC, DenoA, DenoB, DenoC)
 
                             Formula = ""
                             ' The entries are joined with "Or" so that this one step accepts the
                             ' result of any ordering. IndexOf(s) = 0 picks out only the first
-                            ' entry because K has no duplicates.
-                            For Each s In K
-                                If K.IndexOf(s) = 0 Then
+                            ' entry because Reductions has no duplicates.
+                            For Each s In Reductions
+                                If Reductions.IndexOf(s) = 0 Then
                                     Formula = s
                                 Else
                                     Formula = Formula & "Or" & s
                                 End If
                             Next s
                             RightAnswer.Add(Formula)
-                            ' The later steps always continue from K(0), the outcome of the first
-                            ' ordering, even when other alternatives were listed.
-                            Formula = K(0)
-                            ' This parses K(0) back into six integers. It depends on the exact
-                            ' "[a×b×c]/[d×e×f]" layout built in GetReductionResultPattern.
+                            ' The later steps always continue from Reductions(0), the outcome of the
+                            ' first ordering, even when other alternatives were listed.
+                            Formula = Reductions(0)
+                            ' This parses Reductions(0) back into six integers. It depends on the
+                            ' exact "[a×b×c]/[d×e×f]" layout built in GetReductionResultPattern.
                             Formula = Formula.Replace("[", "")
                             Formula = Formula.Replace("]", "")
                             F = Formula.Split("/")
@@ -609,7 +608,6 @@ Public Class HowToCalc
         If GCD(NumeC, DenoB) <> 1 Then  '分子Ｃ、分母Ｂ　約分できる
             ReductionResultPattern.Add("numeC#denoB")
         End If
-        '折衷案
         Dim RRP As New List(Of String)
 
         ' Builds every ordering of the tokens, joined by "@": 1, 2, 6, 24, 120 or 720 sequences
@@ -684,8 +682,7 @@ Public Class HowToCalc
                     Next j
                 Next i
         End Select
-        Dim Numerator As String
-        Dim RRPV As New List(Of String)
+        Dim Results As New List(Of String)
         For Each Pattern As String In RRP
             ' Each ordering starts again from the original values. The copies stop one ordering's
             ' cancellations from carrying into the next.
@@ -729,17 +726,12 @@ Public Class HowToCalc
                 End Select
             Next
 
-            Numerator = "[" & diffNumeA & "×" & diffNumeB & "×" & diffNumeC & "]" & "/" &
-                        "[" & diffDenoA & "×" & diffDenoB & "×" & diffDenoC & "]"
-            RRPV.Add(Numerator)
+            Results.Add("[" & diffNumeA & "×" & diffNumeB & "×" & diffNumeC & "]" & "/" &
+                        "[" & diffDenoA & "×" & diffDenoB & "×" & diffDenoC & "]")
         Next Pattern
-        ' 検証
-        Dim Rrr As New List(Of String)
         ' Distinct removes orderings that end in the same fraction. The caller's "Or" list and its
         ' first-entry test rely on this.
-        Rrr = RRPV.Distinct.ToList
-
-        Return Rrr
+        Return Results.Distinct.ToList
 
     End Function
 
