@@ -1,7 +1,4 @@
-Imports System.Drawing.Text
 Imports System.Drawing.Drawing2D
-Imports System.IO
-Imports System.Text.RegularExpressions
 
 ''' <summary>
 ''' This form shows one problem at a time. The pupil fills in one row of input boxes per solution
@@ -139,14 +136,14 @@ Public Class FormStage
         BtnJudge.Location = New Point(BtnNext.Location.X + BtnNext.Width + 20, BtnNext.Location.Y)
 
         'PicQuestionAreaのサイズ決定
-        Dim IntegerSize As Integer
+        Dim WidthSize As Integer
         ' Stage 6 gets 13 digit widths (364 pixels) for three fractions. The other stages get 11
         ' (308).
         Select Case NowStage
             Case 6
-                IntegerSize = WS * 13
+                WidthSize = WS * 13
             Case Else
-                IntegerSize = WS * 11
+                WidthSize = WS * 11
         End Select
         Dim HeightSize As Integer
         ' The heights are 60 + 82 * rows: 388 for stages 2 and 6, 470 for stage 5, and 306
@@ -162,7 +159,7 @@ Public Class FormStage
 
         'PicQuestionAreaの設定
         PicQuestionArea.BackColor = SystemColors.Window
-        PicQuestionArea.Size = New Size(IntegerSize, HeightSize)
+        PicQuestionArea.Size = New Size(WidthSize, HeightSize)
         ' With 25-pixel margins and 90 × 33 buttons spaced 20 apart, the buttons sit at x = 25,
         ' 135 and 245. The question area starts at y = 25 + 33 + 24 = 82.
         PicQuestionArea.Location = New Point(BtnQuestion.Location.X, BtnQuestion.Location.Y + BtnQuestion.Height + 24)
@@ -240,9 +237,8 @@ Public Class FormStage
             Dim Lbl As LabelEx = DirectCast(sender, LabelEx)
             TargetLabelEx = Lbl
 
-            Dim fm As FormSoftwareKey = FormSoftwareKey
             Dim s As Point = Me.PointToScreen(Lbl.Location)
-            With fm
+            With FormSoftwareKey
                 .StartPosition = FormStartPosition.Manual
                 ' Lbl.Location is relative to PicQuestionArea. Adding the area's own location
                 ' turns it into a form-relative offset before PointToScreen is added. The dialog
@@ -272,7 +268,6 @@ Public Class FormStage
         If Lbl.BorderStyle = BorderStyle.FixedSingle Then
             TargetLabel = Lbl
 
-            Dim fm As FormSK2 = FormSK2
             Dim s As Point = Me.PointToScreen(Lbl.Location)
             With FormSK2
                 .StartPosition = FormStartPosition.Manual
@@ -763,7 +758,6 @@ Public Class FormStage
         If OY < 0 Then e.Graphics.TranslateTransform(0, OY)
 
         Dim StSize As Single = 10
-        Dim PaintItems As List(Of String) = AdvicePaintData
         e.Graphics.Clear(SystemColors.Window)
 
         '文字の設定
@@ -771,13 +765,11 @@ Public Class FormStage
         Dim FntRatio As Single = FntSize / 10
         Dim Fnt As New Font("メイリオ", FntSize)
 
-        For Each Line In PaintItems
-            Dim Ln1 As String() = Line.Split("#")
-            For Each Item In Ln1
+        For Each Line In AdvicePaintData
+            Dim Items As String() = Line.Split("#")
+            For Each Item In Items
                 Dim Cmds As String() = Item.Split("@")
                 Dim Str As String = Cmds(0)
-                Dim Nm As String = Cmds(1)
-                Dim FF As Font = Fnt
                 Dim Fr As Brush = Brushes.Black
                 ' The third field carries one of the marker characters declared with the layout
                 ' constants. Each marker picks a brush.
@@ -801,7 +793,7 @@ Public Class FormStage
                 Dim px As Single = StSize + CSng(Cmds(3)) * FntRatio
                 Dim py As Single = CSng(Cmds(4)) * FntRatio
                 e.Graphics.SmoothingMode = SmoothingMode.HighQuality
-                e.Graphics.DrawString(Str, FF, Fr, px, py)
+                e.Graphics.DrawString(Str, Fnt, Fr, px, py)
             Next
         Next
         Fnt.Dispose()
@@ -890,17 +882,14 @@ Public Class FormStage
             End If
         Next
         For Each Lex As LabelEx In LblExs
-            Dim L As Point = Lex.Location : Dim Si As Size = Lex.Size
-            Dim Te As String = Lex.Text
-
             ' The copy keeps Name, Tag, position and text, so later lookups by name or tag see the
             ' same values after the box is no longer editable.
             Dim Nl As New Label
             PicQuestionArea.Controls.Add(Nl)
             With Nl
                 .Name = Lex.Name : .AutoSize = False : .BorderStyle = BorderStyle.None
-                .Location = L : .Size = Si : .TextAlign = ContentAlignment.MiddleCenter
-                .Font = NFnt : .Text = Te : .Tag = Lex.Tag
+                .Location = Lex.Location : .Size = Lex.Size : .TextAlign = ContentAlignment.MiddleCenter
+                .Font = NFnt : .Text = Lex.Text : .Tag = Lex.Tag
             End With
         Next
         ' The originals are disposed only after all copies exist, because disposing removes a
@@ -958,11 +947,11 @@ Public Class FormStage
             '[a×b]/[c×d]の場合の約分
         ElseIf RegexLine2.IsMatch(Formula) Then
             Dim Values As String() = Formula.Split("/")
-            Dim NumeA As String = Values(0).Substring(1, Values(0).Length - 2)
-            Dim DenoB As String = Values(1).Substring(1, Values(1).Length - 2)
+            Dim Nume As String = Values(0).Substring(1, Values(0).Length - 2)
+            Dim Deno As String = Values(1).Substring(1, Values(1).Length - 2)
 
-            Values = NumeA.Split("×") : Dim N1 As Integer = Values(0) : Dim N2 As Integer = Values(1)
-            Values = DenoB.Split("×") : Dim D1 As Integer = Values(0) : Dim D2 As Integer = Values(1)
+            Values = Nume.Split("×") : Dim N1 As Integer = Values(0) : Dim N2 As Integer = Values(1)
+            Values = Deno.Split("×") : Dim D1 As Integer = Values(0) : Dim D2 As Integer = Values(1)
 
             ' Only crossed pairs are tested, first numerator with second denominator and second
             ' numerator with first denominator. For [2×9]/[3×4], GCD(2,4) = 2 marks NumeA and
@@ -982,11 +971,11 @@ Public Class FormStage
             '[a×b×c]/[d×e×f]の場合の約分
         ElseIf RegexLine3.IsMatch(Formula) Then
             Dim Values As String() = Formula.Split("/")
-            Dim NumeA As String = Values(0).Substring(1, Values(0).Length - 2)
-            Dim DenoB As String = Values(1).Substring(1, Values(1).Length - 2)
+            Dim Nume As String = Values(0).Substring(1, Values(0).Length - 2)
+            Dim Deno As String = Values(1).Substring(1, Values(1).Length - 2)
 
-            Values = NumeA.Split("×") : Dim N1 As Integer = Values(0) : Dim N2 As Integer = Values(1) : Dim N3 As Integer = Values(2)
-            Values = DenoB.Split("×") : Dim D1 As Integer = Values(0) : Dim D2 As Integer = Values(1) : Dim D3 As Integer = Values(2)
+            Values = Nume.Split("×") : Dim N1 As Integer = Values(0) : Dim N2 As Integer = Values(1) : Dim N3 As Integer = Values(2)
+            Values = Deno.Split("×") : Dim D1 As Integer = Values(0) : Dim D2 As Integer = Values(1) : Dim D3 As Integer = Values(2)
 
             ' The six checks cover every numerator/denominator pair except the same-position ones
             ' (A with A, B with B, C with C). Each check is independent, so one box can be tagged
@@ -1051,7 +1040,7 @@ Public Class FormStage
         '分数の設定
         SetFraction(Fraction, YL, "A")
 
-        Dim Sign As New Label : Dim FracNume As New LabelEx
+        Dim Sign As New Label : Dim IntegerBox As New LabelEx
         PicQuestionArea.Controls.Add(Sign) : NextXL += 10
         With Sign
             .AutoSize = False : .Location = New Point(NextXL, YL)
@@ -1061,8 +1050,8 @@ Public Class FormStage
         NextXL += WA
 
         '整数の設定
-        PicQuestionArea.Controls.Add(FracNume)
-        With FracNume
+        PicQuestionArea.Controls.Add(IntegerBox)
+        With IntegerBox
             .AutoSize = False : .Location = New Point(NextXL, YL)
             ' The box width depends on the digit count: 28, 42 or 52 pixels for 1, 2 or 3 digits.
             ' Four or more digits keep the default size, while NextXL does not move at all.
@@ -1087,9 +1076,9 @@ Public Class FormStage
         Dim Values() As String = Formula.Split("×")
         Dim Number As Integer = Values(0) : Dim Fraction = Values(1)
 
-        Dim FracNume As New LabelEx
-        PicQuestionArea.Controls.Add(FracNume)
-        With FracNume
+        Dim IntegerBox As New LabelEx
+        PicQuestionArea.Controls.Add(IntegerBox)
+        With IntegerBox
             .AutoSize = False : .Location = New Point(NextXL, YL)
             Select Case Number.ToString.Length
                 Case 1 : .Size = New Size(WS, HS)
@@ -1131,8 +1120,8 @@ Public Class FormStage
         Dim MultTerms As String() = FNume.Split("×")
         Dim MultTerm1, MultTerm2 As String
         MultTerm1 = MultTerms(0) : MultTerm2 = MultTerms(1)
-        Dim Denos(2) As LabelEx : Dim Center, LeftX, CenterX As Integer
-        Dim LeftDeno As Label
+        Dim Denos(2) As LabelEx : Dim NumeWidth, LeftX, DenoWidth As Integer
+        Dim Sign As Label
 
         For i As Integer = 0 To Denos.Length - 1
             Denos(i) = New LabelEx : PicQuestionArea.Controls.Add(Denos(i))
@@ -1158,11 +1147,11 @@ Public Class FormStage
         Denos(0).Tag = "NumeA"
 
         '点の設置
-        LeftDeno = New Label : PicQuestionArea.Controls.Add(LeftDeno)
-        With LeftDeno
+        Sign = New Label : PicQuestionArea.Controls.Add(Sign)
+        With Sign
             .Location = New Point(NextXL, YL - HS \ 2 - 1)
             .Size = New Size(WA, HS) : .TextAlign = ContentAlignment.MiddleCenter
-            .Font = New Font("メイリオ", 16) : .Text = "×" : .Tag = "Sign"
+            .Font = SFnt : .Text = "×" : .Tag = "Sign"
         End With
         NextXL += WA
 
@@ -1190,16 +1179,16 @@ Public Class FormStage
         End Select
         ' For "[4×3]/[6]" the numerator span is 28 + 24 + 28 = 80. The denominator box is 28 wide,
         ' so it starts (80 - 28) \ 2 = 26 pixels in. The bar spans the full 80 at YL + 19.
-        Center = Denos(1).Location.X + Denos(1).Width - Denos(0).Location.X                       '左端の数字の始まりから右端の数字の終わりまで
-        CenterX = Denos(2).Width                                                                  '分母の大きさ
-        LeftX = Denos(0).Location.X + (Center - CenterX) \ 2                                      '分子全体の大きさから分母の大きさを引いて2で割る
+        NumeWidth = Denos(1).Location.X + Denos(1).Width - Denos(0).Location.X                    '左端の数字の始まりから右端の数字の終わりまで
+        DenoWidth = Denos(2).Width                                                                '分母の大きさ
+        LeftX = Denos(0).Location.X + (NumeWidth - DenoWidth) \ 2                                 '分子全体の大きさから分母の大きさを引いて2で割る
         Denos(2).Location = New Point(LeftX, YL + HS \ 2)
         Denos(2).Text = FDeno : Denos(2).Name = "Deno"
         Denos(2).Tag = "Tag"
 
         Dim Line As New Label : PicQuestionArea.Controls.Add(Line)
         With Line
-            .AutoSize = False : .Width = Center : .Height = 2
+            .AutoSize = False : .Width = NumeWidth : .Height = 2
             .BorderStyle = BorderStyle.FixedSingle : .BackColor = Color.Black
             .Location = New Point(Denos(0).Location.X, Denos(0).Location.Y + HS - 1)
             .BringToFront() : .Tag = "Line"
@@ -1253,13 +1242,9 @@ Public Class FormStage
     Private Sub SetMultThreeFraction(Formula As String, YL As Integer)
         ' If the first term is a mixed number, the whole row moves right by 8 pixels. The three
         ' fractions are named with suffixes A, B and C, which Judge reads back.
-        Dim Formulas As String() = Formula.Split("×")
-        Dim Fraction(2) As String
-        Fraction(0) = Formulas(0) : Fraction(1) = Formulas(1) : Fraction(2) = Formulas(2)
+        Dim Fraction As String() = Formula.Split("×")
         If Fraction(0).Contains("&") Then
             NextXL += 8
-        Else
-            NextXL += 0
         End If
 
         '1つ目
@@ -1529,7 +1514,7 @@ Public Class FormStage
         '分数の設定
         SetFraction(FracA, YL, "A")
 
-        Dim Sign As New Label : Dim FracNume As New LabelEx
+        Dim Sign As New Label : Dim IntegerBox As New LabelEx
         PicQuestionArea.Controls.Add(Sign) : NextXL += 4
         With Sign
             .AutoSize = False : .Location = New Point(NextXL, YL)
@@ -1539,8 +1524,8 @@ Public Class FormStage
         NextXL += WA
 
         '整数の設定
-        PicQuestionArea.Controls.Add(FracNume)
-        With FracNume
+        PicQuestionArea.Controls.Add(IntegerBox)
+        With IntegerBox
             .AutoSize = False : .Location = New Point(NextXL, YL)
             Select Case Number.ToString.Length
                 Case 1 : .Size = New Size(WS, HS)
@@ -1570,8 +1555,8 @@ Public Class FormStage
         Dim FracDn1 As String = Values(0) : Dim FracDn2 As String = Values(1)
 
         'Deno3つ分の正方形を配置する
-        Dim Denos(2) As LabelEx : Dim Center, LeftX As Integer
-        Dim LeftNume As Label
+        Dim Denos(2) As LabelEx : Dim DenoWidth, LeftX As Integer
+        Dim Sign As Label
 
         For i As Integer = 0 To 2
             Denos(i) = New LabelEx : PicQuestionArea.Controls.Add(Denos(i))
@@ -1596,9 +1581,9 @@ Public Class FormStage
         Denos(1).Text = FracDn1 : Denos(1).Name = "DenoA"
         Denos(1).Tag = "DenoA"
         '点の設置
-        LeftNume = New Label : PicQuestionArea.Controls.Add(LeftNume)
+        Sign = New Label : PicQuestionArea.Controls.Add(Sign)
 
-        With LeftNume
+        With Sign
             .Location = New Point(NextXL, YL + HS \ 2 - 1)
             .Size = New Size(WA, HS) : .TextAlign = ContentAlignment.MiddleCenter
             .Font = SFnt : .Text = "×" : .Tag = "Sign"
@@ -1627,15 +1612,15 @@ Public Class FormStage
         End Select
 
         '分子の位置の決定
-        Center = Denos(2).Location.X + Denos(2).Width - Denos(1).Location.X               '左端の数字の始まりから右端の数字の終わりまで
-        LeftX = Denos(1).Location.X + (Center - Denos(0).Width) \ 2                      '分母全体の大きさから分子の大きさを引いて2で割る
+        DenoWidth = Denos(2).Location.X + Denos(2).Width - Denos(1).Location.X            '左端の数字の始まりから右端の数字の終わりまで
+        LeftX = Denos(1).Location.X + (DenoWidth - Denos(0).Width) \ 2                   '分母全体の大きさから分子の大きさを引いて2で割る
         Denos(0).Location = New Point(LeftX, YL - HS \ 2)
         Denos(0).Text = FracNume : Denos(0).Name = "Nume"
         Denos(0).Tag = "Nume"
 
         Dim Line As New Label : PicQuestionArea.Controls.Add(Line)
         With Line
-            .AutoSize = False : .Width = Center : .Height = 2
+            .AutoSize = False : .Width = DenoWidth : .Height = 2
             .BorderStyle = BorderStyle.FixedSingle : .BackColor = Color.Black
             .Location = New Point(Denos(1).Location.X, Denos(1).Location.Y - 1)
             .BringToFront() : .Tag = "Line"
@@ -1707,7 +1692,7 @@ Public Class FormStage
 
         Dim Denos(3) As LabelEx          '宣言する分子・分母
         Dim Sign1 As Label  '×を入れるための式
-        Dim LeftDeno As Label
+        Dim Sign2 As Label
         For i As Integer = 0 To Denos.Length - 1         '4つのLabelExを宣言する
             Denos(i) = New LabelEx : PicQuestionArea.Controls.Add(Denos(i))
         Next
@@ -1770,8 +1755,8 @@ Public Class FormStage
         Denos(2).Text = MultTermA : Denos(2).Name = "DenoA"
         Denos(2).Tag = "DenoA"
 
-        LeftDeno = New Label : PicQuestionArea.Controls.Add(LeftDeno)
-        With LeftDeno
+        Sign2 = New Label : PicQuestionArea.Controls.Add(Sign2)
+        With Sign2
             .Location = New Point(NextXL, YL + HS \ 2)
             .Size = New Size(WA, HS) : .TextAlign = ContentAlignment.MiddleCenter
             .Font = SFnt : .Text = "×" : .Tag = "Sign"
@@ -1807,7 +1792,7 @@ Public Class FormStage
     ''' for the terms of a product.
     ''' </summary>
     Private Sub SetFraction(Fraction As String, YL As Integer, Suffix As String)
-        Dim KSi As String = "", KFu As String = "", KFd As String = ""
+        Dim WholePart As String = "", NumePart As String = "", DenoPart As String = ""
         Dim Denos(2) As LabelEx
         For i As Integer = 0 To Denos.Length - 1
             Denos(i) = New LabelEx
@@ -1822,30 +1807,30 @@ Public Class FormStage
             End With
         Next
 
-        ' For "2&1/3", KSi = "2" and the rest becomes "1/3", so KFu = "1" and KFd = "3". Text with
-        ' "&" but no "/" fits none of the branches, and all three parts stay empty.
+        ' For "2&1/3", WholePart = "2" and the rest becomes "1/3", so NumePart = "1" and DenoPart =
+        ' "3". Text with "&" but no "/" fits none of the branches, and all three parts stay empty.
         If Fraction.Contains("&") AndAlso Fraction.Contains("/") Then
             Dim Location As Integer = Fraction.IndexOf("&")
-            KSi = Fraction.Substring(0, Location)
-            Fraction = Fraction.Replace(KSi & "&", "")
+            WholePart = Fraction.Substring(0, Location)
+            Fraction = Fraction.Replace(WholePart & "&", "")
             Location = Fraction.IndexOf("/")
-            KFu = Fraction.Substring(0, Location)
-            KFd = Fraction.Substring(Location + 1)
+            NumePart = Fraction.Substring(0, Location)
+            DenoPart = Fraction.Substring(Location + 1)
         ElseIf Not Fraction.Contains("&") AndAlso Fraction.Contains("/") Then
             Dim Location As Integer = Fraction.IndexOf("/")
-            KFu = Fraction.Substring(0, Location)
-            KFd = Fraction.Substring(Location + 1)
+            NumePart = Fraction.Substring(0, Location)
+            DenoPart = Fraction.Substring(Location + 1)
         ElseIf Not Fraction.Contains("&") AndAlso Not Fraction.Contains("/") Then
-            KSi = Fraction
+            WholePart = Fraction
         End If
 
         Dim Ts As Integer
         '帯分数で、分子と分母に数がある場合、または帯分数ではない場合
         'Part1 9/9 の場合
-        If KSi <> "" AndAlso KFu.Length = 1 AndAlso KFd.Length = 1 Then
+        If WholePart <> "" AndAlso NumePart.Length = 1 AndAlso DenoPart.Length = 1 Then
             With Denos(0)                               '帯分数の場合
                 .Size = New Size(WS, HS)
-                .Location = New Point(NextXL, YL) : .Text = KSi
+                .Location = New Point(NextXL, YL) : .Text = WholePart
                 .Name = "Co" & Suffix
             End With
             ' The whole-number box overlaps the fraction by one pixel.
@@ -1853,13 +1838,13 @@ Public Class FormStage
 
             With Denos(1)
                 .Size = New Size(WS, HS)                 '分数　分子の場合
-                .Location = New Point(NextXL, YL - HS \ 2) : .Text = KFu
+                .Location = New Point(NextXL, YL - HS \ 2) : .Text = NumePart
                 .Name = "Nume" & Suffix
             End With
 
             With Denos(2)
                 .Size = New Size(WS, HS)                 '分数　分母の場合
-                .Location = New Point(NextXL, YL + HS \ 2) : .Text = KFd
+                .Location = New Point(NextXL, YL + HS \ 2) : .Text = DenoPart
                 .Name = "Deno" & Suffix
             End With
             NextXL += WS
@@ -1870,23 +1855,23 @@ Public Class FormStage
         ' Ts centres a 1-digit box over a 2-digit one: (42 - 28) \ 2 = 7 pixels. Digit-count
         ' combinations without a branch below leave their boxes empty, and those boxes are
         ' disposed at the end.
-        If KSi <> "" AndAlso KFu.Length = 1 AndAlso KFd.Length = 2 Then
+        If WholePart <> "" AndAlso NumePart.Length = 1 AndAlso DenoPart.Length = 2 Then
             With Denos(0)                                       '帯分数の場合
                 .Size = New Size(WS, HS)
-                .Location = New Point(NextXL, YL) : .Text = KSi
+                .Location = New Point(NextXL, YL) : .Text = WholePart
                 .Name = "Co" & Suffix
             End With
             NextXL += WS - 1
 
             With Denos(1)
                 .Size = New Size(WS, HS)                         '分数　分子の場合
-                .Location = New Point(NextXL + Ts, YL - HS \ 2) : .Text = KFu
+                .Location = New Point(NextXL + Ts, YL - HS \ 2) : .Text = NumePart
                 .Name = "Nume" & Suffix
             End With
 
             With Denos(2)
                 .Size = New Size(WW, HS)                         '分数　分母の場合
-                .Location = New Point(NextXL, YL + HS \ 2) : .Text = KFd
+                .Location = New Point(NextXL, YL + HS \ 2) : .Text = DenoPart
                 .Name = "Deno" & Suffix
             End With
             NextXL += WW
@@ -1894,46 +1879,46 @@ Public Class FormStage
 
         'Part3 99/9 の場合
         Ts = (WW - WS) \ 2
-        If KSi <> "" AndAlso KFu.Length = 2 AndAlso KFd.Length = 1 Then
+        If WholePart <> "" AndAlso NumePart.Length = 2 AndAlso DenoPart.Length = 1 Then
             With Denos(0)                                       '帯分数の場合
                 .Size = New Size(WS, HS)
-                .Location = New Point(NextXL, YL) : .Text = KSi
+                .Location = New Point(NextXL, YL) : .Text = WholePart
                 .Name = "Co" & Suffix
             End With
             NextXL += WS - 1
 
             With Denos(1)
                 .Size = New Size(WW, HS)                         '分数　分子の場合
-                .Location = New Point(NextXL, YL - HS \ 2) : .Text = KFu
+                .Location = New Point(NextXL, YL - HS \ 2) : .Text = NumePart
                 .Name = "Nume" & Suffix
             End With
 
             With Denos(2)
                 .Size = New Size(WS, HS)                         '分数　分母の場合
-                .Location = New Point(NextXL + Ts, YL + HS \ 2) : .Text = KFd
+                .Location = New Point(NextXL + Ts, YL + HS \ 2) : .Text = DenoPart
                 .Name = "Deno" & Suffix
             End With
             NextXL += WW
         End If
 
         'Part4 99/99 の場合
-        If KSi <> "" AndAlso KFu.Length = 2 AndAlso KFd.Length = 2 Then
+        If WholePart <> "" AndAlso NumePart.Length = 2 AndAlso DenoPart.Length = 2 Then
             With Denos(0)                                           '帯分数の場合
                 .Size = New Size(WS, HS)
-                .Location = New Point(NextXL, YL) : .Text = KSi
+                .Location = New Point(NextXL, YL) : .Text = WholePart
                 .Name = "Co" & Suffix
             End With
             NextXL += WS - 1
 
             With Denos(1)
                 .Size = New Size(WW, HS)                             '分数　分子の場合
-                .Location = New Point(NextXL, YL - HS \ 2) : .Text = KFu
+                .Location = New Point(NextXL, YL - HS \ 2) : .Text = NumePart
                 .Name = "Nume" & Suffix
             End With
 
             With Denos(2)
                 .Size = New Size(WW, HS)                             '分数　分母の場合
-                .Location = New Point(NextXL, YL + HS \ 2) : .Text = KFd
+                .Location = New Point(NextXL, YL + HS \ 2) : .Text = DenoPart
                 .Name = "Deno" & Suffix
             End With
             NextXL += WW
@@ -1941,16 +1926,16 @@ Public Class FormStage
 
         '帯分数ではない場合
         '分子Part1 9/9 の場合
-        If KSi = "" AndAlso KFu.Length = 1 AndAlso KFd.Length = 1 Then
+        If WholePart = "" AndAlso NumePart.Length = 1 AndAlso DenoPart.Length = 1 Then
             With Denos(1)
                 .Size = New Size(WS, HS)                 '分数　分子の場合
-                .Location = New Point(NextXL, YL - HS \ 2) : .Text = KFu
+                .Location = New Point(NextXL, YL - HS \ 2) : .Text = NumePart
                 .Name = "Nume" & Suffix
             End With
 
             With Denos(2)
                 .Size = New Size(WS, HS)                 '分数　分母の場合
-                .Location = New Point(NextXL, YL + HS \ 2) : .Text = KFd
+                .Location = New Point(NextXL, YL + HS \ 2) : .Text = DenoPart
                 .Name = "Deno" & Suffix
             End With
             NextXL += WS
@@ -1959,16 +1944,16 @@ Public Class FormStage
         '帯分数ではない場合
         '分子Part2 9/99 の場合
         Ts = (WW - WS) \ 2
-        If KSi = "" AndAlso KFu.Length = 1 AndAlso KFd.Length = 2 Then
+        If WholePart = "" AndAlso NumePart.Length = 1 AndAlso DenoPart.Length = 2 Then
             With Denos(1)                                         '分数　分子の場合
                 .Size = New Size(WS, HS)
-                .Location = New Point(NextXL + Ts, YL - HS \ 2) : .Text = KFu
+                .Location = New Point(NextXL + Ts, YL - HS \ 2) : .Text = NumePart
                 .Name = "Nume" & Suffix
             End With
 
             With Denos(2)                                         '分数　分母の場合
                 .Size = New Size(WW, HS)
-                .Location = New Point(NextXL, YL + HS \ 2) : .Text = KFd
+                .Location = New Point(NextXL, YL + HS \ 2) : .Text = DenoPart
                 .Name = "Deno" & Suffix
             End With
             NextXL += 2 * WS
@@ -1976,16 +1961,16 @@ Public Class FormStage
 
         '帯分数ではない場合
         '分子Part3 99/9 の場合
-        If KSi = "" AndAlso KFu.Length = 2 AndAlso KFd.Length = 1 Then
+        If WholePart = "" AndAlso NumePart.Length = 2 AndAlso DenoPart.Length = 1 Then
             With Denos(1)                            '分数　分子の場合
                 .Size = New Size(WW, HS)
-                .Location = New Point(NextXL, YL - HS \ 2) : .Text = KFu
+                .Location = New Point(NextXL, YL - HS \ 2) : .Text = NumePart
                 .Name = "Nume" & Suffix
             End With
 
             With Denos(2)                            '分数　分母の場合
                 .Size = New Size(WS, HS)
-                .Location = New Point(NextXL + Ts, YL + HS \ 2) : .Text = KFd
+                .Location = New Point(NextXL + Ts, YL + HS \ 2) : .Text = DenoPart
                 .Name = "Deno" & Suffix
             End With
             NextXL += 2 * WS
@@ -1993,16 +1978,16 @@ Public Class FormStage
 
         '帯分数ではない場合
         '分子Part4 99/99 の場合
-        If KSi = "" AndAlso KFu.Length = 2 AndAlso KFd.Length = 2 Then
+        If WholePart = "" AndAlso NumePart.Length = 2 AndAlso DenoPart.Length = 2 Then
             With Denos(1)                            '分数　分子の場合
                 .Size = New Size(WW, HS)
-                .Location = New Point(NextXL, YL - HS \ 2) : .Text = KFu
+                .Location = New Point(NextXL, YL - HS \ 2) : .Text = NumePart
                 .Name = "Nume" & Suffix
             End With
 
             With Denos(2)                        '分数　分母の場合
                 .Size = New Size(WW, HS)
-                .Location = New Point(NextXL, YL + HS \ 2) : .Text = KFd
+                .Location = New Point(NextXL, YL + HS \ 2) : .Text = DenoPart
                 .Name = "Deno" & Suffix
             End With
             NextXL += 2 * WS
@@ -2010,18 +1995,18 @@ Public Class FormStage
 
         '帯分数ではない場合
         '分子Part5 9/999 の場合
-        If KSi = "" AndAlso KFu.Length = 1 AndAlso KFd.Length = 3 Then
+        If WholePart = "" AndAlso NumePart.Length = 1 AndAlso DenoPart.Length = 3 Then
             ' Here a 1-digit numerator is centred over a 3-digit denominator: (52 - 28) \ 2 = 12.
             Ts = (WT - WS) \ 2
             With Denos(1)                               '分数　分子の場合
                 .Size = New Size(WS, HS)
-                .Location = New Point(NextXL + Ts, YL - HS \ 2) : .Text = KFu
+                .Location = New Point(NextXL + Ts, YL - HS \ 2) : .Text = NumePart
                 .Name = "Nume" & Suffix
             End With
 
             With Denos(2)                           '分数　分母の場合
                 .Size = New Size(WT, HS)
-                .Location = New Point(NextXL, YL + HS \ 2) : .Text = KFd
+                .Location = New Point(NextXL, YL + HS \ 2) : .Text = DenoPart
                 .Name = "Deno" & Suffix
             End With
             NextXL += 3 * WS
@@ -2029,30 +2014,30 @@ Public Class FormStage
 
         '帯分数ではない場合
         '分子Part6 99/999 の場合
-        If KSi = "" AndAlso KFu.Length = 2 AndAlso KFd.Length = 3 Then
+        If WholePart = "" AndAlso NumePart.Length = 2 AndAlso DenoPart.Length = 3 Then
             ' Here a 2-digit numerator is centred over a 3-digit denominator: (52 - 42) \ 2 = 5.
             Ts = (WT - WW) \ 2
 
             With Denos(1)                               '分数　分子の場合
                 .Size = New Size(WW, HS)
-                .Location = New Point(NextXL + Ts, YL - HS \ 2) : .Text = KFu
+                .Location = New Point(NextXL + Ts, YL - HS \ 2) : .Text = NumePart
                 .Name = "Nume" & Suffix
             End With
 
             With Denos(2)                           '分数　分母の場合
                 .Size = New Size(WT, HS)
-                .Location = New Point(NextXL, YL + HS \ 2) : .Text = KFd : .Name = "Deno" & Suffix
+                .Location = New Point(NextXL, YL + HS \ 2) : .Text = DenoPart : .Name = "Deno" & Suffix
             End With
             NextXL += 3 * WS
         End If
 
         '整数の時
-        If KSi <> "" AndAlso KFu = "" AndAlso KFd = "" Then
+        If WholePart <> "" AndAlso NumePart = "" AndAlso DenoPart = "" Then
             ' This is the integer case. No fraction bar is drawn, because the bar branches below
             ' all fail and the line is disposed.
             With Denos(0)
-                If KSi.Length = 1 Then .Size = New Size(WS, HS) Else .Size = New Size(WW, HS)
-                .Location = New Point(NextXL, YL) : .Text = KSi
+                If WholePart.Length = 1 Then .Size = New Size(WS, HS) Else .Size = New Size(WW, HS)
+                .Location = New Point(NextXL, YL) : .Text = WholePart
                 .Name = "Co" & Suffix
             End With
             NextXL += WS - 1
@@ -2064,7 +2049,7 @@ Public Class FormStage
         ' both ways of placing the bar put it at YL + 19. Its width follows the wider part: 51, 41
         ' or 27 pixels. NextXL is then reset to the bar's right end minus one. This overrides the
         ' advances made above.
-        If KFd.Length = 3 Then
+        If DenoPart.Length = 3 Then
             With Line
                 .AutoSize = False : .Width = WT - 1 : .Height = 2
                 .BorderStyle = BorderStyle.FixedSingle : .BackColor = Color.Black
@@ -2072,11 +2057,11 @@ Public Class FormStage
                 .BringToFront() : .Tag = "Line"
             End With : NextXL = Line.Location.X + Line.Width - 1
             'Case 2,3
-        ElseIf KFd.Length <> 3 AndAlso (KFu.Length = 2 OrElse KFd.Length = 2) Then   'KFu か KFd が2桁のとき
+        ElseIf DenoPart.Length <> 3 AndAlso (NumePart.Length = 2 OrElse DenoPart.Length = 2) Then   'NumePart か DenoPart が2桁のとき
             With Line
                 .AutoSize = False : .Width = WW - 1 : .Height = 2
                 .BorderStyle = BorderStyle.FixedSingle : .BackColor = Color.Black
-                If KFu.Length = 2 Then
+                If NumePart.Length = 2 Then
                     .Location = New Point(Denos(1).Location.X, Denos(1).Location.Y + HS - 1)
                 Else
                     .Location = New Point(Denos(2).Location.X, Denos(2).Location.Y - 1)
@@ -2085,7 +2070,7 @@ Public Class FormStage
                 .BringToFront() : .Tag = "Line"
             End With : NextXL = Line.Location.X + Line.Width - 1
             'Case 4
-        ElseIf KFd.Length <> 3 AndAlso KFu.Length = 1 AndAlso KFd.Length = 1 Then
+        ElseIf DenoPart.Length <> 3 AndAlso NumePart.Length = 1 AndAlso DenoPart.Length = 1 Then
             With Line
                 .AutoSize = False : .Width = WS - 1 : .Height = 2
                 .BorderStyle = BorderStyle.FixedSingle : .Location = New Point(Denos(1).Location.X, Denos(1).Location.Y + HS - 1)
