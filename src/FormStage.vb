@@ -2056,7 +2056,6 @@ Public Class FormStage
                 .Location = New Point(Denos(2).Location.X, Denos(2).Location.Y - 1)
                 .BringToFront() : .Tag = "Line"
             End With : NextXL = Line.Location.X + Line.Width - 1
-            'Case 2,3
         ElseIf DenoPart.Length <> 3 AndAlso (NumePart.Length = 2 OrElse DenoPart.Length = 2) Then   'NumePart か DenoPart が2桁のとき
             With Line
                 .AutoSize = False : .Width = WW - 1 : .Height = 2
@@ -2069,7 +2068,6 @@ Public Class FormStage
 
                 .BringToFront() : .Tag = "Line"
             End With : NextXL = Line.Location.X + Line.Width - 1
-            'Case 4
         ElseIf DenoPart.Length <> 3 AndAlso NumePart.Length = 1 AndAlso DenoPart.Length = 1 Then
             With Line
                 .AutoSize = False : .Width = WS - 1 : .Height = 2
